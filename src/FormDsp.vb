@@ -100,7 +100,7 @@ Public Class FormDsp
         If LsPlugins.SelectedIndex > 0 Then
             Dim index As Integer = LsPlugins.SelectedIndex
             LsPlugins.Items.Insert(index - 1, LsPlugins.SelectedItem)
-            LsPlugins.Items.RemoveAt(LsPlugins.SelectedIndex)
+            LsPlugins.Items.RemoveAt(index + 1)
             LsPlugins.SelectedIndex = index - 1
             RestartDsp()
         End If
