@@ -156,9 +156,9 @@ Public Class FormDsp
                 For i = 0 To Var.DspAllPlugins.Count - 1
                     Dim p As WINAMP_DSP = CType(Var.DspAllPlugins.Item(i), WINAMP_DSP)
                     If Path.GetFileName(p.File) = words(j) Then
-                        ' Priority is the plugin's position in the full plugin list plus one, not
-                        ' its position in the chain.
-                        LoadDsp(words(j).ToString(), i + 1)
+                        ' Priority comes from the position in the chain: a higher priority runs
+                        ' first, so the first saved name gets the highest.
+                        LoadDsp(words(j).ToString(), words.Length - 1 - j)
                     End If
                     p = Nothing
                 Next
@@ -197,6 +197,7 @@ Public Class FormDsp
             i = Nothing
         Catch ex As Exception
             MsgBox(ex.Message)
+            Return False
         End Try
         Return True
     End Function

@@ -101,10 +101,10 @@ Public Class DspJobsTests
     End Function
 
     <Fact>
-    Public Sub LoadStartsTheSavedChainOnTheMainMixerWithFoundListPriorities()
+    Public Sub LoadStartsTheSavedChainOnTheMainMixerWithChainPriorities()
         Load("dsp_c.dll;dsp_a.dll;")
         Assert.Equal({"BASS_WADSP_Start file=dsp_c.dll channel=77", "BASS_WADSP_Start file=dsp_a.dll channel=77"}, Reached("BASS_WADSP_Start"))
-        Assert.Equal({"BASS_WADSP_ChannelSetDSP file=dsp_c.dll channel=77 priority=3", "BASS_WADSP_ChannelSetDSP file=dsp_a.dll channel=77 priority=1"}, Reached("BASS_WADSP_ChannelSetDSP"))
+        Assert.Equal({"BASS_WADSP_ChannelSetDSP file=dsp_c.dll channel=77 priority=2", "BASS_WADSP_ChannelSetDSP file=dsp_a.dll channel=77 priority=1"}, Reached("BASS_WADSP_ChannelSetDSP"))
     End Sub
 
     <Theory, InlineData(Nothing), InlineData("")>
@@ -189,6 +189,8 @@ Public Class DspJobsTests
         Assert.Equal(expected, SavedChain)
         Assert.Equal(expected, String.Concat(Items(form.LsPlugins).Select(Function(name) name & ";")))
         Assert.Equal(expected, String.Concat(Reached("BASS_WADSP_Start").Select(Function(line) line.Split(" "c, "="c)(2) & ";")))
+        ' A higher priority runs first, so the processing order is the new order too.
+        Assert.Equal(expected, String.Concat(Reached("BASS_WADSP_ChannelSetDSP").OrderByDescending(Function(line) CInt(line.Split("="c).Last())).Select(Function(line) line.Split(" "c, "="c)(2) & ";")))
     End Sub
 
     <Theory, InlineData(True, 0), InlineData(False, 2)>
