@@ -188,9 +188,10 @@ Public Class DspJobsTests
                               End Sub))
         Assert.Equal(expected, SavedChain)
         Assert.Equal(expected, String.Concat(Items(form.LsPlugins).Select(Function(name) name & ";")))
-        Assert.Equal(expected, String.Concat(Reached("BASS_WADSP_Start").Select(Function(line) line.Split(" "c, "="c)(2) & ";")))
+        Dim fileOf = Function(line As String) line.Split(" "c, "="c)(2) & ";"
+        Assert.Equal(expected, String.Concat(Reached("BASS_WADSP_Start").Select(fileOf)))
         ' A higher priority runs first, so the processing order is the new order too.
-        Assert.Equal(expected, String.Concat(Reached("BASS_WADSP_ChannelSetDSP").OrderByDescending(Function(line) CInt(line.Split("="c).Last())).Select(Function(line) line.Split(" "c, "="c)(2) & ";")))
+        Assert.Equal(expected, String.Concat(Reached("BASS_WADSP_ChannelSetDSP").OrderByDescending(Function(line) CInt(line.Split("="c).Last())).Select(fileOf)))
     End Sub
 
     <Theory, InlineData(True, 0), InlineData(False, 2)>
