@@ -139,7 +139,7 @@ Public Class DspPlugin
 
         Else
             ' The title text is whatever SongData.ToString returns for the new track.
-            BassWaDsp.BASS_WADSP_SetSongTitle(CInt(Pluginhandle), dtr.ToString)
+            BassWaDsp.BASS_WADSP_SetSongTitle(Pluginhandle, dtr.ToString)
         End If
     End Sub
 

@@ -22,7 +22,7 @@ Public Class FormDsp
     Friend Function ReadDspChain() As Boolean
         LsPlugins.Items.Clear()
         For i As Integer = 0 To Var.DspChain.Count - 1
-            LsPlugins.Items.Add(CType(Var.DspChain(i), rdjInterface.TableData).TableName)
+            LsPlugins.Items.Add(Var.DspChain(i).TableName)
         Next
     End Function
 
@@ -130,8 +130,8 @@ Public Class FormDsp
     Private Sub RestartDsp()
         SaveDsp()
         For i As Integer = 0 To Var.DspChain.Count - 1
-            BassWaDsp.BASS_WADSP_Stop(CType(Var.DspChain(i), rdjInterface.TableData).TableID)
-            BassWaDsp.BASS_WADSP_FreeDSP(CType(Var.DspChain(i), rdjInterface.TableData).TableID)
+            BassWaDsp.BASS_WADSP_Stop(Var.DspChain(i).TableID)
+            BassWaDsp.BASS_WADSP_FreeDSP(Var.DspChain(i).TableID)
         Next
         Var.DspChain.Clear()
         CreateDspChain()
@@ -154,11 +154,11 @@ Public Class FormDsp
             ' "0" gives one part, so nothing loads.
             For j = 0 To words.Length - 2
                 For i = 0 To Var.DspAllPlugins.Count - 1
-                    Dim p As WINAMP_DSP = CType(Var.DspAllPlugins.Item(i), WINAMP_DSP)
+                    Dim p As WINAMP_DSP = Var.DspAllPlugins.Item(i)
                     If Path.GetFileName(p.File) = words(j) Then
                         ' Priority comes from the position in the chain: a higher priority runs
                         ' first, so the first saved name gets the highest.
-                        LoadDsp(words(j).ToString(), words.Length - 1 - j)
+                        LoadDsp(words(j), words.Length - 1 - j)
                     End If
                     p = Nothing
                 Next
@@ -207,9 +207,9 @@ Public Class FormDsp
         Dim index As Integer
         Dim i As Integer
         For i = 0 To Var.DspChain.Count - 1
-            If CType(Var.DspChain(i), rdjInterface.TableData).TableName = dspPlugin Then
-                BassWaDsp.BASS_WADSP_Stop(CType(Var.DspChain(i), rdjInterface.TableData).TableID)
-                BassWaDsp.BASS_WADSP_FreeDSP(CType(Var.DspChain(i), rdjInterface.TableData).TableID)
+            If Var.DspChain(i).TableName = dspPlugin Then
+                BassWaDsp.BASS_WADSP_Stop(Var.DspChain(i).TableID)
+                BassWaDsp.BASS_WADSP_FreeDSP(Var.DspChain(i).TableID)
                 ' index keeps the last match. Because duplicates are refused on add, there is at
                 ' most one match.
                 index = i
@@ -226,8 +226,8 @@ Public Class FormDsp
     Friend Sub DspOpenConfig(ByVal dspPlugin As String)
         Dim i As Integer
         For i = 0 To Var.DspChain.Count - 1
-            If CType(Var.DspChain(i), rdjInterface.TableData).TableName = dspPlugin Then
-                Un4seen.Bass.AddOn.WaDsp.BassWaDsp.BASS_WADSP_Config(CType(Var.DspChain(i), rdjInterface.TableData).TableID)
+            If Var.DspChain(i).TableName = dspPlugin Then
+                Un4seen.Bass.AddOn.WaDsp.BassWaDsp.BASS_WADSP_Config(Var.DspChain(i).TableID)
             End If
         Next
         i = Nothing
