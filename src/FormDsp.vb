@@ -160,13 +160,9 @@ Public Class FormDsp
                         ' first, so the first saved name gets the highest.
                         LoadDsp(words(j), words.Length - 1 - j)
                     End If
-                    p = Nothing
                 Next
             Next
-            j = Nothing
-            i = Nothing
         End If
-        list = Nothing
     End Function
 
     Friend Function LoadDsp(ByVal dspPluginName As String, ByVal dspPriority As Integer) As Boolean
@@ -194,7 +190,6 @@ Public Class FormDsp
             Else
                 Return False
             End If
-            i = Nothing
         Catch ex As Exception
             MsgBox(ex.Message)
             Return False
@@ -216,11 +211,9 @@ Public Class FormDsp
                 found = True
             End If
         Next
-        i = Nothing
         If found Then
             Var.DspChain.RemoveAt(index)
         End If
-        index = Nothing
         Return found
     End Function
     Friend Sub DspOpenConfig(ByVal dspPlugin As String)
@@ -230,7 +223,6 @@ Public Class FormDsp
                 Un4seen.Bass.AddOn.WaDsp.BassWaDsp.BASS_WADSP_Config(Var.DspChain(i).TableID)
             End If
         Next
-        i = Nothing
     End Sub
     Private Sub BtnSave_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtnSave.Click
         SaveDsp()
