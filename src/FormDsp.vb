@@ -108,15 +108,15 @@ Public Class FormDsp
     Private Sub BtDspDownClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtDspDown.Click
         If LsPlugins.SelectedIndex >= 0 AndAlso LsPlugins.SelectedIndex < LsPlugins.Items.Count - 1 Then
             Dim index As Integer = LsPlugins.SelectedIndex
-            Dim tmp1 As Object = LsPlugins.Items(index)
-            Dim tmp2 As Object = LsPlugins.Items(index + 1)
+            Dim movedDown As Object = LsPlugins.Items(index)
+            Dim movedUp As Object = LsPlugins.Items(index + 1)
 
             ' Both removals use the same index because the first one shifts the next row into it.
             LsPlugins.Items.RemoveAt(index)
             LsPlugins.Items.RemoveAt(index)
 
-            LsPlugins.Items.Insert(index, tmp2)
-            LsPlugins.Items.Insert(index + 1, tmp1)
+            LsPlugins.Items.Insert(index, movedUp)
+            LsPlugins.Items.Insert(index + 1, movedDown)
             LsPlugins.SelectedItem = LsPlugins.Items(index + 1)
 
             RestartDsp()
@@ -197,12 +197,12 @@ Public Class FormDsp
         Return True
     End Function
 
-    Friend Function UnloadDsp(ByVal dspPlugin As String) As Boolean
+    Friend Function UnloadDsp(ByVal dspPluginName As String) As Boolean
         Dim found As Boolean
         Dim index As Integer
         Dim i As Integer
         For i = 0 To Var.DspChain.Count - 1
-            If Var.DspChain(i).TableName = dspPlugin Then
+            If Var.DspChain(i).TableName = dspPluginName Then
                 BassWaDsp.BASS_WADSP_Stop(Var.DspChain(i).TableID)
                 BassWaDsp.BASS_WADSP_FreeDSP(Var.DspChain(i).TableID)
                 ' index keeps the last match. Because duplicates are refused on add, there is at
@@ -216,10 +216,10 @@ Public Class FormDsp
         End If
         Return found
     End Function
-    Friend Sub DspOpenConfig(ByVal dspPlugin As String)
+    Friend Sub DspOpenConfig(ByVal dspPluginName As String)
         Dim i As Integer
         For i = 0 To Var.DspChain.Count - 1
-            If Var.DspChain(i).TableName = dspPlugin Then
+            If Var.DspChain(i).TableName = dspPluginName Then
                 Un4seen.Bass.AddOn.WaDsp.BassWaDsp.BASS_WADSP_Config(Var.DspChain(i).TableID)
             End If
         Next
