@@ -26,11 +26,11 @@ Partial Class About
         Me.Label1 = New System.Windows.Forms.Label
         Me.SuspendLayout()
         '
-        'OK_Button
+        'OKButton
         '
         Me.OKButton.Anchor = System.Windows.Forms.AnchorStyles.None
         Me.OKButton.Location = New System.Drawing.Point(100, 153)
-        Me.OKButton.Name = "OK_Button"
+        Me.OKButton.Name = "OKButton"
         Me.OKButton.Size = New System.Drawing.Size(67, 23)
         Me.OKButton.TabIndex = 0
         Me.OKButton.Text = "OK"
